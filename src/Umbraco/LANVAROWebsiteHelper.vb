@@ -415,7 +415,7 @@ Public Class LANVAROWebsiteHelper
           Dim assemblies = BuildManager.GetReferencedAssemblies().Cast(Of Assembly)()
           For Each assembly In assemblies
             Dim attributes = assembly.GetCustomAttributes(Of DetailPageTemplateAttribute)
-            For Each attribute In attributes
+            For Each attribute As DetailPageTemplateAttribute In attributes
               ' For a type registered by several assemblies, the first attribute found wins, in
               ' the order BuildManager returns the assemblies.
               If Not m_detailTemplates.ContainsKey(attribute.Type) Then
