@@ -1,9 +1,11 @@
 Public Class SiteTests
+    Private ReadOnly m_site As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../example/"))
+
     ''' <summary>
     ''' The responses of the example's site, hosted by ASP.NET.
     ''' </summary>
     Private Function Run(ParamArray urls As String()) As String()
-        Return Program.Run(Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../example/")), urls)
+        Return Program.Run(m_site, urls)
     End Function
 
     Private Function Locations(sitemap As String) As Dictionary(Of String, String)
@@ -26,7 +28,13 @@ Public Class SiteTests
 
     <Fact>
     Public Sub TheDetailTemplateComesFromTheSitesAssemblyAttribute()
-        Dim response = Run("http://site.test/producten/rode-stoel/1/").Single()
-        Assert.Equal("Rode stoel | http://site.test/producten/rode-stoel/1/ | ~/Views/Product.cshtml", response)
+        Const expected = "Rode stoel | http://site.test/producten/rode-stoel/1/ | ~/Views/Product.cshtml"
+        Assert.Equal(expected, Run("http://site.test/producten/rode-stoel/1/").Single())
+
+        ' Each round is a new site whose first requests load the templates at the same time.
+        For round = 1 To 5
+            Dim host = DirectCast(Hosting.ApplicationHost.CreateApplicationHost(GetType(SiteHost), "/", m_site), SiteHost)
+            Assert.All(Enumerable.Range(0, 8).AsParallel().WithDegreeOfParallelism(8).Select(Function(i) host.Process(New Uri("http://site.test/producten/rode-stoel/1/"))).ToArray(), Sub(i) Assert.Equal(expected, i))
+        Next
     End Sub
 End Class

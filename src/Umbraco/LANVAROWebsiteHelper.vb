@@ -411,18 +411,20 @@ Public Class LANVAROWebsiteHelper
     If m_detailTemplates Is Nothing Then
       SyncLock m_detailTemplatesLock
         If m_detailTemplates Is Nothing Then
-          m_detailTemplates = New Dictionary(Of Type, String)
+          Dim templates = New Dictionary(Of Type, String)
           Dim assemblies = BuildManager.GetReferencedAssemblies().Cast(Of Assembly)()
           For Each assembly In assemblies
             Dim attributes = assembly.GetCustomAttributes(Of DetailPageTemplateAttribute)
             For Each attribute As DetailPageTemplateAttribute In attributes
               ' For a type registered by several assemblies, the first attribute found wins, in
               ' the order BuildManager returns the assemblies.
-              If Not m_detailTemplates.ContainsKey(attribute.Type) Then
-                m_detailTemplates.Add(attribute.Type, attribute.Location)
+              If Not templates.ContainsKey(attribute.Type) Then
+                templates.Add(attribute.Type, attribute.Location)
               End If
             Next
           Next
+          ' Assigned only when complete, so a reader outside the lock never sees a half-built map.
+          m_detailTemplates = templates
         End If
       End SyncLock
     End If
