@@ -134,7 +134,7 @@ Public Class LANVAROWebsiteHelper
   ''' Use this method in the indexer setup to add a detailpage provider for each type
   '''</summary>
   Friend Shared Function GetDetailPageTypes(domain As String) As IEnumerable(Of Type)
-    Dim basePaths = GetDetailPathPaths(domain)
+    Dim basePaths = GetDetailPagePaths(domain)
     If basePaths IsNot Nothing Then
       Return basePaths.Keys
     End If
@@ -226,8 +226,8 @@ Public Class LANVAROWebsiteHelper
     Return TypeIsHosted(contentType, HttpContext.Current.Request.Url.Authority)
   End Function
   Public Shared Function TypeIsHosted(contentType As Type, authority As String) As Boolean
-    Dim basePaths = GetDetailPathPaths(authority)
-    ' GetDetailPathPaths never returns Nothing; an unknown domain yields an empty dictionary.
+    Dim basePaths = GetDetailPagePaths(authority)
+    ' GetDetailPagePaths never returns Nothing; an unknown domain yields an empty dictionary.
     If basePaths.ContainsKey(contentType) Then
       Return True
     Else
@@ -237,7 +237,7 @@ Public Class LANVAROWebsiteHelper
     End If
   End Function
   Private Shared Function GetDetailPageInfoForType(contentType As Type, authority As String) As DetailPageInfo
-    Dim basePaths = GetDetailPathPaths(authority)
+    Dim basePaths = GetDetailPagePaths(authority)
     If basePaths Is Nothing Then Return Nothing
 
     If basePaths.ContainsKey(contentType) Then
@@ -305,7 +305,7 @@ Public Class LANVAROWebsiteHelper
       query = ApplyContentFilter(contentType, authority, query)
       Return query
     Else
-      Dim basePaths = GetDetailPathPaths(authority)
+      Dim basePaths = GetDetailPagePaths(authority)
       TraceError(GetType(WebsiteHelper), "{0} is not hosted on {1}, Available types are {2}",
         contentType, authority, String.Join(",", basePaths.Select(Function(i) String.Format("{0}>{1}", i.Key, i.Value.Url))))
     End If
@@ -361,7 +361,7 @@ Public Class LANVAROWebsiteHelper
     ' The detail page's own address is excluded, so only longer addresses below it match, compared
     ' without regard to case. If several base addresses are prefixes, the first in the dictionary
     ' wins.
-    Dim basePath = GetDetailPathPaths(uri.Authority).Values.Where(Function(i) Not String.Equals(testUrl, i.Url, StringComparison.InvariantCultureIgnoreCase) AndAlso
+    Dim basePath = GetDetailPagePaths(uri.Authority).Values.Where(Function(i) Not String.Equals(testUrl, i.Url, StringComparison.InvariantCultureIgnoreCase) AndAlso
               testUrl.StartsWith(i.Url, StringComparison.InvariantCultureIgnoreCase)).
               FirstOrDefault()
     If basePath IsNot Nothing Then
@@ -384,7 +384,7 @@ Public Class LANVAROWebsiteHelper
 
     ' This uses the same prefix rule as GetPublishedContentIDForDetailPageUrl: an exact match with
     ' a base address never counts, and the first prefix match wins.
-    Return GetDetailPathPaths(uri.Authority).Where(Function(i) Not String.Equals(testUrl, i.Value.Url, StringComparison.InvariantCultureIgnoreCase) AndAlso
+    Return GetDetailPagePaths(uri.Authority).Where(Function(i) Not String.Equals(testUrl, i.Value.Url, StringComparison.InvariantCultureIgnoreCase) AndAlso
         testUrl.StartsWith(i.Value.Url, StringComparison.InvariantCultureIgnoreCase)).
         Select(Function(i) i.Key).FirstOrDefault()
 
@@ -473,13 +473,13 @@ Public Class LANVAROWebsiteHelper
   ''' Load all detail pages and there type from the umbraco backoffice. This method must be called when publishing detailpages.
   ''' </summary>
   ''' <remarks>Use this method in the SearcherIndexer to reload the detailpages after alle new node are indexed.
-  ''' <example>This sample shows the call to LoadDetailPathPaths<code>
+  ''' <example>This sample shows the call to LoadDetailPagePaths<code>
   ''' If sender.IndexerName = "ExternalIndexer" Then
-  '''   WebsiteHelper.LoadDetailPathPaths()
+  '''   WebsiteHelper.LoadDetailPagePaths()
   ''' ElseIf sender.IndexerName = "InternalIndexer"
   '''</code></example>
   '''</remarks>
-  Friend Shared Sub LoadDetailPathPaths()
+  Friend Shared Sub LoadDetailPagePaths()
 
     ' Without an Umbraco context nothing is loaded and m_detailPagePaths keeps its current value.
     If UmbracoContext.Current IsNot Nothing Then
@@ -541,14 +541,14 @@ Public Class LANVAROWebsiteHelper
     End If
   End Sub
 
-  Private Shared Function GetDetailPathPaths(domain As String) As Dictionary(Of Type, DetailPageInfo)
+  Private Shared Function GetDetailPagePaths(domain As String) As Dictionary(Of Type, DetailPageInfo)
     ' An empty map counts as not loaded, so a load that finds no detail pages is repeated on the
     ' next call.
     If m_detailPagePaths Is Nothing OrElse m_detailPagePaths.Count = 0 Then
       SyncLock m_detailPagePathsLock
         If m_detailPagePaths Is Nothing OrElse m_detailPagePaths.Count = 0 Then
           TraceWarning(GetType(LANVAROWebsiteHelper), "m_detailPagePaths is empty, generating...")
-          LoadDetailPathPaths()
+          LoadDetailPagePaths()
         End If
       End SyncLock
     End If

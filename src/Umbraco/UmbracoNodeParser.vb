@@ -9,7 +9,7 @@ Public Class UmbracoNodeParser
     ''' Detail page paths are loaded when this package is applied.
     ''' </summary>
     Public Sub Apply() Implements IPackage.Apply
-        Call LoadDetailPathPaths()
+        Call LoadDetailPagePaths()
     End Sub
 
 End Class
