@@ -145,14 +145,14 @@ Public Class LANVAROWebsiteHelper
   ''' Return the publiced content ViewPath for the specified type
   ''' </summary>
   Public Shared Function GetDetailTemplate(type As Type) As String
-    Dim taglibs = GetDetailTemplates()
-    If taglibs Is Nothing Then Return Nothing
-    If taglibs.ContainsKey(type) Then
-      Return taglibs(type)
+    Dim templates = GetDetailTemplates()
+    If templates Is Nothing Then Return Nothing
+    If templates.ContainsKey(type) Then
+      Return templates(type)
     Else
       ' When there is no exact match, the first registered template whose type inherits the
       ' requested type is used.
-      Return taglibs.Where(Function(i) i.Key.Inherits(type)).Select(Function(i) i.Value).FirstOrDefault()
+      Return templates.Where(Function(i) i.Key.Inherits(type)).Select(Function(i) i.Value).FirstOrDefault()
     End If
   End Function
 
