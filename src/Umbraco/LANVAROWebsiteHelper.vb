@@ -232,8 +232,7 @@ Public Class LANVAROWebsiteHelper
       Return True
     Else
       'Check if the ContentType inherits from a hosted type
-      Dim basePath = basePaths.Where(Function(i) contentType.Inherits(i.Key) OrElse i.Key.Inherits(contentType)).Count() > 0
-      Return basePath
+      Return basePaths.Where(Function(i) contentType.Inherits(i.Key) OrElse i.Key.Inherits(contentType)).Count() > 0
     End If
   End Function
   Private Shared Function GetDetailPageInfoForType(contentType As Type, authority As String) As DetailPageInfo
@@ -244,8 +243,7 @@ Public Class LANVAROWebsiteHelper
       Return basePaths(contentType)
     Else
       'Check if the ContentType inherits from a hosted type
-      Dim basePath = basePaths.Where(Function(i) contentType.Inherits(i.Key)).Select(Function(i) i.Value).FirstOrDefault()
-      Return basePath
+      Return basePaths.Where(Function(i) contentType.Inherits(i.Key)).Select(Function(i) i.Value).FirstOrDefault()
     End If
   End Function
   ''' <summary>
@@ -302,8 +300,7 @@ Public Class LANVAROWebsiteHelper
     If (TypeIsHosted(contentType, authority)) Then
       ' "IsVisible" is a Dynamic LINQ predicate, so only visible entities are ever returned.
       Dim query = EntityStore.Query(contentType).Where("IsVisible")
-      query = ApplyContentFilter(contentType, authority, query)
-      Return query
+      Return ApplyContentFilter(contentType, authority, query)
     Else
       Dim basePaths = GetDetailPagePaths(authority)
       TraceError(GetType(WebsiteHelper), "{0} is not hosted on {1}, Available types are {2}",
@@ -320,8 +317,7 @@ Public Class LANVAROWebsiteHelper
     Dim pathParts = url.AbsolutePath.Split(New Char() {"/"c}, StringSplitOptions.RemoveEmptyEntries)
     Dim value As String = pathParts.LastOrDefault()
     Try
-      Dim index = Integer.Parse(value)
-      Return index
+      Return Integer.Parse(value)
     Catch ex As Exception
       TraceWarning(GetType(WebsiteHelper), String.Format("Cannot convert url {0} to a detailitem", url))
       ' Callers treat any negative value as "no index", so a segment such as "-5" is rejected the
