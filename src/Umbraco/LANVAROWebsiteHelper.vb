@@ -328,8 +328,8 @@ Public Class LANVAROWebsiteHelper
 
   Public Shared Function GetUrlForDetailPageContent(detailItem As IPublishedContentItem, domain As String) As String
     If detailItem Is Nothing Or String.IsNullOrEmpty(domain) Then Return String.Empty
-    Dim type = EntityStore.GetStoreType(DirectCast(detailItem, Object).GetType())
-    Dim index = DirectCast(detailItem, IEntity).Index
+    Dim type = EntityStore.GetStoreType(detailItem.GetType())
+    Dim index = detailItem.Index
     Dim urlName = detailItem.FriendlyUrlName
     Return GetUrlForDetailPageContent(domain, type, index, urlName)
   End Function
